@@ -28,10 +28,10 @@ Public MustInherit Class EntityBase
     ''' </summary>
     Protected Function GetFileNameWithoutDecorations(ByVal fileName As String) As String
         Dim fileNameWithoutExtension = fileName.Substring(0, fileName.LastIndexOf("."c))
-        Return fileNameWithoutExtension.Substring(fileNameWithoutExtension.LastIndexOf("\"c) + 1)
+        Return fileNameWithoutExtension.Substring(fileNameWithoutExtension.LastIndexOfAny(New Char() {"\"c, "/"c}) + 1)
     End Function
 
     Protected Function GetDirectoryNameWithoutDecorations(ByVal directoryName As String) As String
-        Return directoryName.Substring(directoryName.LastIndexOf("\"c) + 1)
+        Return directoryName.Substring(directoryName.LastIndexOfAny(New Char() {"\"c, "/"c}) + 1)
     End Function
 End Class
