@@ -56,10 +56,11 @@ Public Class Lists
             newDS.AcceptChanges()
 
             ' Dots become subfolders: "Smoke.Login" writes to Lists\Smoke\Login\{GID}.xml. The
-            ' folder must already exist, or WriteXml throws DirectoryNotFoundException. In VB,
+            ' folder is created when it does not exist yet. In VB,
             ' Nothing compares equal to String.Empty, so Nothing writes to the top folder. A file
             ' with the same GID elsewhere in the tree is left in place.
             If namespaceName <> String.Empty Then
+                IO.Directory.CreateDirectory(XMLFilesPath + namespaceName.Replace(".", "\"))
                 newDS.WriteXml(XMLFilesPath + namespaceName.Replace(".", "\") + "\" + listsRow.GID.ToString() + ".xml")
             Else
                 newDS.WriteXml(XMLFilesPath + listsRow.GID.ToString() + ".xml")

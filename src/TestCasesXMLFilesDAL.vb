@@ -55,8 +55,8 @@ Partial Public Class TestCases
 
     ''' <summary>
     ''' Dots in the namespace become folders, so "Login.Admin" writes root\Login\Admin\GID.xml.
-    ''' The folder must already exist, because WriteXml does not create it and throws
-    ''' DirectoryNotFoundException.
+    ''' The folder is created first when it does not exist yet, because WriteXml does not
+    ''' create it.
     ''' </summary>
     Public Overloads Sub Save(ByVal session As Framework.Platform.ESSession, ByVal testCaseDataSet As BE.TestCases, ByVal namespaceName As String) Implements IDAL.TestCases.Save
 
@@ -74,6 +74,7 @@ Partial Public Class TestCases
         ' In Visual Basic a Nothing string compares equal to String.Empty here, so a Nothing
         ' namespace also saves to the root.
         If Not namespaceName = String.Empty Then
+            System.IO.Directory.CreateDirectory(XMLFilesPath & namespaceName.Replace("."c, "\"c))
             savingDS.WriteXml(XMLFilesPath & namespaceName.Replace("."c, "\"c) & "\" & tcr.GID.ToString() & ".xml")
         Else
             savingDS.WriteXml(XMLFilesPath & tcr.GID.ToString() & ".xml")
