@@ -69,12 +69,12 @@ Public Class Actions
 
     ''' <summary>
     ''' Checks a folder's files before its subfolders, depth first, and returns the first match or
-    ''' Nothing. Every file name with a dot must parse as a GUID, or New Guid throws and the search
-    ''' stops.
+    ''' Nothing. Files whose names do not parse as a GUID are skipped.
     ''' </summary>
     Private Function ReadFromPath(ByVal actionGID As System.Guid, ByVal path As String) As BE.Actions
+        Dim fileGID As Guid
         For Each oneFile As String In IO.Directory.GetFiles(path)
-            If oneFile.LastIndexOf("."c) > -1 AndAlso actionGID.Equals(New Guid(GetFileNameWithoutDecorations(oneFile))) Then
+            If oneFile.LastIndexOf("."c) > -1 AndAlso Guid.TryParse(GetFileNameWithoutDecorations(oneFile), fileGID) AndAlso actionGID.Equals(fileGID) Then
                 Return ReadAction(oneFile)
             End If
         Next

@@ -111,12 +111,13 @@ Public Class Lists
 #Region "Private Methods"
 
     ''' <summary>
-    ''' Checks files before subfolders, depth first, and returns the first match or Nothing. Every
-    ''' dotted file name must parse as a GUID, or the search throws.
+    ''' Checks files before subfolders, depth first, and returns the first match or Nothing. Files
+    ''' whose names do not parse as a GUID are skipped.
     ''' </summary>
     Private Function ReadFromPath(ByVal listGID As System.Guid, ByVal path As String) As Tests.BE.Lists
+        Dim fileGID As Guid
         For Each oneFile As String In IO.Directory.GetFiles(path)
-            If oneFile.LastIndexOf("."c) > -1 AndAlso listGID.Equals(New Guid(GetFileNameWithoutDecorations(oneFile))) Then
+            If oneFile.LastIndexOf("."c) > -1 AndAlso Guid.TryParse(GetFileNameWithoutDecorations(oneFile), fileGID) AndAlso listGID.Equals(fileGID) Then
                 Return ReadList(oneFile)
             End If
         Next
@@ -291,8 +292,9 @@ Public Class Lists
     ''' Returns True after the first deletion so that callers up the recursion stop searching.
     ''' </summary>
     Private Function DeleteFromPath(ByVal listGID As System.Guid, ByVal path As String) As Boolean
+        Dim fileGID As Guid
         For Each oneFile As String In IO.Directory.GetFiles(path)
-            If oneFile.LastIndexOf("."c) > -1 AndAlso listGID.Equals(New Guid(GetFileNameWithoutDecorations(oneFile))) Then
+            If oneFile.LastIndexOf("."c) > -1 AndAlso Guid.TryParse(GetFileNameWithoutDecorations(oneFile), fileGID) AndAlso listGID.Equals(fileGID) Then
                 System.IO.File.Delete(oneFile)
                 Return True
             End If

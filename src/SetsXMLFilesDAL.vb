@@ -28,13 +28,13 @@ Partial Public Class Sets
     ''' <summary>
     ''' Searches depth first and the first match wins. Every file in a folder is checked before
     ''' any subfolder, so a GID present in two folders resolves to the shallower copy. A file
-    ''' name that does not parse as a Guid makes the Guid constructor throw FormatException,
-    ''' which ends the whole search.
+    ''' whose name does not parse as a Guid is skipped.
     ''' </summary>
     Private Function ReadFromPath(ByVal setGID As Guid, ByVal path As String) As BE.Sets
 
+        Dim fileGID As Guid
         For Each file As String In System.IO.Directory.GetFiles(path)
-            If (file.LastIndexOf("."c) > -1) AndAlso (setGID = New Guid(GetFileNameWithoutDecorations(file))) Then
+            If (file.LastIndexOf("."c) > -1) AndAlso Guid.TryParse(GetFileNameWithoutDecorations(file), fileGID) AndAlso (setGID = fileGID) Then
 
                 Return ReadSet(file)
 

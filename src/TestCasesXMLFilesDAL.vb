@@ -216,12 +216,13 @@ Partial Public Class TestCases
 
     ''' <summary>
     ''' Same depth-first, first-match search as Sets.ReadFromPath. Shallower copies win, and a
-    ''' file name that is not a Guid throws FormatException.
+    ''' file whose name is not a Guid is skipped.
     ''' </summary>
     Private Function ReadFromPath(ByVal testCaseGID As Guid, ByVal path As String) As BE.TestCases
 
+        Dim fileGID As Guid
         For Each file As String In System.IO.Directory.GetFiles(path)
-            If (file.LastIndexOf("."c) > -1) AndAlso (testCaseGID = New Guid(GetFileNameWithoutDecorations(file))) Then
+            If (file.LastIndexOf("."c) > -1) AndAlso Guid.TryParse(GetFileNameWithoutDecorations(file), fileGID) AndAlso (testCaseGID = fileGID) Then
 
                 Return ReadTestCase(file)
 
@@ -451,8 +452,9 @@ Partial Public Class TestCases
     ''' </summary>
     Private Function DeleteFromPath(ByVal testCaseGID As Guid, ByVal path As String) As Boolean
 
+        Dim fileGID As Guid
         For Each filePath As String In System.IO.Directory.GetFiles(path)
-            If (filePath.LastIndexOf("."c) > -1) AndAlso (testCaseGID = New Guid(GetFileNameWithoutDecorations(filePath))) Then
+            If (filePath.LastIndexOf("."c) > -1) AndAlso Guid.TryParse(GetFileNameWithoutDecorations(filePath), fileGID) AndAlso (testCaseGID = fileGID) Then
 
                 File.Delete(filePath)
                 Return True

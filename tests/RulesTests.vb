@@ -31,7 +31,7 @@ Public Class RulesTests
     End Sub
 
     <Fact>
-    Public Sub Read_PrefersTheShallowerCopyAndReadsNothingForAnUnknownGID()
+    Public Sub ReadAndDelete_PreferTheShallowerCopyAndSkipFilesNotNamedByAGID()
         Dim deepTestCase As BE.TestCases = NewTestCase("Deep", Nothing)
         testCasesDAL.Save(Session, deepTestCase, "Login")
         CType(deepTestCase._TestCases.Rows(0), BE.TestCases.TestCasesRow).Name = "Top"
@@ -40,6 +40,11 @@ Public Class RulesTests
         listsDAL.Save(Session, deepList, "Smoke")
         CType(deepList._Lists.Rows(0), BE.Lists.ListsRow).Name = "Top"
         listsDAL.Save(Session, deepList)
+        For Each folder As String In {"Actions", "Lists", "TestCases"}
+            IO.File.WriteAllText(FilePath(folder, "notes.txt"), String.Empty)
+        Next
+        listsDAL.Delete(Session, Guid.NewGuid())
+        testCasesDAL.Delete(Session, Guid.NewGuid())
 
         Assert.Equal({"Top"}, NamesOf(testCasesDAL.Read(Session, GIDOf(deepTestCase))._TestCases))
         Assert.Equal({"Top"}, NamesOf(listsDAL.Read(Session, GIDOf(deepList))._Lists))

@@ -30,6 +30,7 @@ Public Class SetsTests
         fileSet.DataSetName = "NewDataSet"
         IO.Directory.CreateDirectory(FilePath("Sets", "Regression"))
         fileSet.WriteXml(FilePath("Sets", "Regression", setRow.GID.ToString() & ".xml"))
+        IO.File.WriteAllText(FilePath("Sets", "notes.txt"), String.Empty)
 
         Dim readSet As BE.Sets = setsDAL.Read(Session, setRow.GID)
 
