@@ -19,7 +19,7 @@ Public Class Actions
     ''' setting in Tests.xml. The trailing backslash is needed because file and folder names are
     ''' appended directly.
     ''' </summary>
-    Private Shared XMLFilesPath As String = ESConstants.GetDirectoryPath(ESDirectoryPath.ESAppDir) + Sections.Settings("Tests.xml", "XMLFiles_Directory") + "\Actions\"
+    Private Shared XMLFilesPath As String = ESConstants.GetDirectoryPath(ESDirectoryPath.ApplicationDirectory) + Sections.Settings("Tests.xml", "XMLFiles_Directory") + "\Actions\"
 
 #End Region
 

@@ -17,7 +17,7 @@ Public Class Lists
     ''' Built once when the type loads; the trailing backslash is needed because names are appended
     ''' directly.
     ''' </summary>
-    Private Shared XMLFilesPath As String = ESConstants.GetDirectoryPath(ESDirectoryPath.ESAppDir) + Sections.Settings("Tests.xml", "XMLFiles_Directory") + "\Lists\"
+    Private Shared XMLFilesPath As String = ESConstants.GetDirectoryPath(ESDirectoryPath.ApplicationDirectory) + Sections.Settings("Tests.xml", "XMLFiles_Directory") + "\Lists\"
 
 #End Region
 

@@ -10,11 +10,10 @@ Namespace Platform
     End Class
 
     ''' <summary>
-    ''' Both values name the program's folder.
+    ''' The folders GetDirectoryPath can name.
     ''' </summary>
     Public Enum ESDirectoryPath
         ApplicationDirectory = 0
-        ESAppDir = 0
     End Enum
 
     Public Class ESConstants
