@@ -505,11 +505,10 @@ Partial Public Class TestCases
         ''' </summary>
         Public Function IsSatisfiedBy(ByVal candidate As BE.TestCases) As Boolean Implements DevPatterns.Specification.ISpecification(Of BE.TestCases).IsSatisfiedBy
 
-            Dim testCasesDS As BE.TestCases = candidate
             ' WE ALLOW TO HAVE NOT LOADED TEST CASE DATASET (WE DON'T ALLOW INVALID TESTCASES)
-            If Not testCasesDS._TestCases.Rows.Count = 1 Then Return False
+            If Not candidate._TestCases.Rows.Count = 1 Then Return False
 
-            Dim tcr As BE.TestCases.TestCasesRow = testCasesDS._TestCases.Rows(0)
+            Dim tcr As BE.TestCases.TestCasesRow = candidate._TestCases.Rows(0)
             If tcr.IsNameNull Then Return False
 
             If tcr.Name.ToLower.StartsWith(_name.ToLower) Then
@@ -533,11 +532,10 @@ Partial Public Class TestCases
 
         Public Function IsSatisfiedBy(ByVal candidate As BE.TestCases) As Boolean Implements DevPatterns.Specification.ISpecification(Of BE.TestCases).IsSatisfiedBy
 
-            Dim testCasesDS As BE.TestCases = candidate
             ' WE ALLOW TO HAVE NOT LOADED TEST CASE DATASET (WE DON'T ALLOW INVALID TESTCASES)
-            If Not testCasesDS._TestCases.Rows.Count = 1 Then Return False
+            If Not candidate._TestCases.Rows.Count = 1 Then Return False
 
-            Dim tcr As BE.TestCases.TestCasesRow = testCasesDS._TestCases.Rows(0)
+            Dim tcr As BE.TestCases.TestCasesRow = candidate._TestCases.Rows(0)
             If tcr.IsNameNull Then Return False
 
             If tcr.Name.ToLower.EndsWith(_name.ToLower) Then
@@ -561,11 +559,10 @@ Partial Public Class TestCases
 
         Public Function IsSatisfiedBy(ByVal candidate As BE.TestCases) As Boolean Implements DevPatterns.Specification.ISpecification(Of BE.TestCases).IsSatisfiedBy
 
-            Dim testCasesDS As BE.TestCases = candidate
             ' WE ALLOW TO HAVE NOT LOADED TEST CASE DATASET (WE DON'T ALLOW INVALID TESTCASES)
-            If Not testCasesDS._TestCases.Rows.Count = 1 Then Return False
+            If Not candidate._TestCases.Rows.Count = 1 Then Return False
 
-            Dim tcr As BE.TestCases.TestCasesRow = testCasesDS._TestCases.Rows(0)
+            Dim tcr As BE.TestCases.TestCasesRow = candidate._TestCases.Rows(0)
             If tcr.IsNameNull Then Return False
 
             If tcr.Name.ToLower.Contains(_name.ToLower) Then
@@ -589,11 +586,10 @@ Partial Public Class TestCases
 
         Public Function IsSatisfiedBy(ByVal candidate As BE.TestCases) As Boolean Implements DevPatterns.Specification.ISpecification(Of BE.TestCases).IsSatisfiedBy
 
-            Dim testCasesDS As BE.TestCases = candidate
             ' WE ALLOW TO HAVE NOT LOADED TEST CASE DATASET (WE DON'T ALLOW INVALID TESTCASES)
-            If Not testCasesDS._TestCases.Rows.Count = 1 Then Return False
+            If Not candidate._TestCases.Rows.Count = 1 Then Return False
 
-            Dim tcr As BE.TestCases.TestCasesRow = testCasesDS._TestCases.Rows(0)
+            Dim tcr As BE.TestCases.TestCasesRow = candidate._TestCases.Rows(0)
             If tcr.IsDescriptionNull Then Return False
 
             If tcr.Description.ToLower.StartsWith(_description.ToLower) Then
@@ -617,11 +613,10 @@ Partial Public Class TestCases
 
         Public Function IsSatisfiedBy(ByVal candidate As BE.TestCases) As Boolean Implements DevPatterns.Specification.ISpecification(Of BE.TestCases).IsSatisfiedBy
 
-            Dim testCasesDS As BE.TestCases = candidate
             ' WE ALLOW TO HAVE NOT LOADED TEST CASE DATASET (WE DON'T ALLOW INVALID TESTCASES)
-            If Not testCasesDS._TestCases.Rows.Count = 1 Then Return False
+            If Not candidate._TestCases.Rows.Count = 1 Then Return False
 
-            Dim tcr As BE.TestCases.TestCasesRow = testCasesDS._TestCases.Rows(0)
+            Dim tcr As BE.TestCases.TestCasesRow = candidate._TestCases.Rows(0)
             If tcr.IsDescriptionNull Then Return False
 
             If tcr.Description.ToLower.EndsWith(_description.ToLower) Then
@@ -645,11 +640,10 @@ Partial Public Class TestCases
 
         Public Function IsSatisfiedBy(ByVal candidate As BE.TestCases) As Boolean Implements DevPatterns.Specification.ISpecification(Of BE.TestCases).IsSatisfiedBy
 
-            Dim testCasesDS As BE.TestCases = candidate
             ' WE ALLOW TO HAVE NOT LOADED TEST CASE DATASET (WE DON'T ALLOW INVALID TESTCASES)
-            If Not testCasesDS._TestCases.Rows.Count = 1 Then Return False
+            If Not candidate._TestCases.Rows.Count = 1 Then Return False
 
-            Dim tcr As BE.TestCases.TestCasesRow = testCasesDS._TestCases.Rows(0)
+            Dim tcr As BE.TestCases.TestCasesRow = candidate._TestCases.Rows(0)
             If tcr.IsDescriptionNull Then Return False
 
             If tcr.Description.ToLower.Contains(_description.ToLower) Then
